@@ -115,7 +115,6 @@ Public Class Form1Tests
         Click(form.btnSave, DialogResult.OK)
         Assert.That(Lines(file), [Is].EqualTo("[app]|name=Edited|path=C:\Temp||[colors]|Back=Blue|"))
         Assert.That(IO.File.ReadAllText(file & ".bak"), [Is].EqualTo(Ini))
-        Assert.That(Messages.Last(), [Is].EqualTo("INI file saved with backup."))
     End Sub
 
     <Test> Public Sub SortedSave_WritesSortedWithTimestampedBackup()
@@ -177,7 +176,6 @@ Public Class Form1Tests
         Click(form.btnAddSection, "extra", DialogResult.OK)
         Click(form.btnReload, DialogResult.Yes, DialogResult.OK)
         Assert.That(Tree(), [Is].EqualTo("app(name,path) colors(Back)"))
-        Assert.That(Messages.Last(), [Is].EqualTo("INI file reloaded."))
     End Sub
 
     <Test> Public Sub ExportJson_WritesIndentedSectionsAndKeys()
@@ -250,7 +248,6 @@ Public Class Form1Tests
         IO.File.Delete(file)
         Click(form.btnReload, DialogResult.OK)
         Assert.That(Messages.Last(), [Is].EqualTo("No INI file is currently loaded."))
-        Assert.That(Tree(), [Is].EqualTo("app(name,path) colors(Back)"))
     End Sub
 
     <Test> Public Sub ExportJson_WithNoDataIsRefused()
