@@ -198,8 +198,9 @@ Public Class Form1Tests
     <TestCase("k=v" & vbLf & "[a]")>
     Public Sub Parser_RejectsNonIniAndClearsTreePathAndStatus(content As String)
         Start(Ini)
-        IO.File.WriteAllText(Path.Combine(folder, "bad.ini"), content)
-        Click(form.btnOpen, Path.Combine(folder, "bad.ini"), DialogResult.OK)
+        Dim bad = Path.Combine(folder, "bad.ini")
+        IO.File.WriteAllText(bad, content)
+        Click(form.btnOpen, bad, DialogResult.OK)
         Assert.That(Messages.Last(), [Is].EqualTo("Not a standard Windowd INI file"))
         Assert.That(Tree() & form.ToolStripStatusLabel1.Text, [Is].Empty)
         Click(form.btnSave)
