@@ -12,6 +12,10 @@ Public Class Form1
     ''' While False, Save, Reload and Export return without doing anything.
     ''' </summary>
     Private isINI As Boolean
+    ''' <summary>
+    ''' The encoding the file was read in. Both save routines write it back in the same one.
+    ''' </summary>
+    Private iniEncoding As System.Text.Encoding = New System.Text.UTF8Encoding(False)
 
     ' Load INI file using OpenFileDialog
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles MyBase.Load
@@ -41,8 +45,12 @@ Public Class Form1
 
         isINI = True
 
+        ' A file that is not valid UTF-8 is read, and saved, in the ANSI code page.
+        iniEncoding = If(File.ReadAllText(path).Contains(ChrW(&HFFFD)),
+                         System.Text.Encoding.GetEncoding(Globalization.CultureInfo.CurrentCulture.TextInfo.ANSICodePage),
+                         New System.Text.UTF8Encoding(False))
         ' Comments and blank lines are not kept, so any save writes the file without them.
-        For Each line In File.ReadAllLines(path)
+        For Each line In File.ReadAllLines(path, iniEncoding)
             Dim trimmed = line.Trim()
 
             If trimmed.StartsWith(";") OrElse String.IsNullOrEmpty(trimmed) Then
@@ -150,7 +158,7 @@ Public Class Form1
             End If
 
             ' Write out sorted content
-            Using writer As New StreamWriter(path)
+            Using writer As New StreamWriter(path, False, iniEncoding)
                 ' Sections and keys are ordered with the default string comparer, which is
                 ' culture-sensitive.
                 For Each section In iniData.Keys.OrderBy(Function(k) k)
@@ -179,7 +187,7 @@ Public Class Form1
             End If
 
             ' Overwrite file
-            Using writer As New StreamWriter(path)
+            Using writer As New StreamWriter(path, False, iniEncoding)
                 For Each section In iniData
                     writer.WriteLine($"[{section.Key}]")
                     For Each kv In section.Value
@@ -232,6 +240,11 @@ Public Class Form1
         Dim newKey As String = InputBox("Enter new key name:", "Add Key")
         If String.IsNullOrWhiteSpace(newKey) Then
             MessageBox.Show("Key name cannot be empty.", "Error", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            Return
+        End If
+        ' Such a key would be read back split at its '=', as a comment or as a section header.
+        If newKey.Contains("=") OrElse newKey.Trim().StartsWith(";") OrElse newKey.Trim().StartsWith("[") Then
+            MessageBox.Show("Key name cannot contain '=' or start with ';' or '['.", "Error", MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Return
         End If
 
@@ -369,6 +382,7 @@ Public Class Form1
         If result = DialogResult.No Then Return
 
         LoadIniFile(iniPath)
+        If isINI = False Then Exit Sub
         PopulateTree()
 
         MessageBox.Show("INI file reloaded.", "Reloaded", MessageBoxButtons.OK, MessageBoxIcon.Information)

@@ -117,6 +117,17 @@ Public Class Form1Tests
         Assert.That(IO.File.ReadAllText(file & ".bak"), [Is].EqualTo(Ini))
     End Sub
 
+    <Test> Public Sub Save_KeepsAnAnsiFileInItsEncoding()
+        Dim file = Start(Ini)
+        Dim ansi = Text.Encoding.GetEncoding(1252)
+        IO.File.WriteAllBytes(file, ansi.GetBytes("[app]" & vbLf & "name=Café" & vbLf))
+        Click(form.btnOpen, file)
+        form.treeIni.SelectedNode = Node(0, 0)
+        Assert.That(form.txtValue.Text, [Is].EqualTo("Café"))
+        Click(form.btnSave, DialogResult.OK)
+        Assert.That(IO.File.ReadAllText(file, ansi), Does.StartWith("[app]" & Environment.NewLine & "name=Café" & Environment.NewLine))
+    End Sub
+
     <Test> Public Sub SortedSave_WritesSortedWithTimestampedBackup()
         Dim file = Start("[b]" & vbLf & "z=1" & vbLf & "a=2" & vbLf & "[a]" & vbLf & "k=v")
         form.chkSortBeforeSave.Checked = True
