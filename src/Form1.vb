@@ -140,13 +140,13 @@ Public Class Form1
         End If
         ' The whole file is written even when no key is selected.
         If chkSortBeforeSave.Checked = True Then
-            SaveIniFile(iniPath)
+            SaveIniFileSorted(iniPath)
         Else
-            SaveIniFile2(iniPath)
+            SaveIniFileUnsorted(iniPath)
         End If
 
     End Sub
-    Private Sub SaveIniFile(path As String)
+    Private Sub SaveIniFileSorted(path As String)
         Try
             ' Backup original file with timestamp
             If File.Exists(path) Then
@@ -176,7 +176,7 @@ Public Class Form1
             MessageBox.Show("Error saving file: " & ex.Message, "Save Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
-    Private Sub SaveIniFile2(path As String)
+    Private Sub SaveIniFileUnsorted(path As String)
         Try
             ' Backup original file
             If File.Exists(path) Then
